@@ -1,7 +1,7 @@
 ''' <summary>
 ''' Transportation table with stores as rows and shops as columns. Capacities are edited while no
-''' basis exists; MinimalElement builds one, after which ProposeBaseChange and ChangeBase swap
-''' cells.
+''' basis exists; NorthWestCorner or MinimalElement builds one, after which ProposeBaseChange and
+''' ChangeBase swap cells.
 ''' </summary>
 Class TPMatrix
 
@@ -301,6 +301,39 @@ Class TPMatrix
 				cloned_store_caps(minc.row) -= cloned_shop_caps(minc.column)
 			End If
 		End While
+		m_base_done = True
+		m_iteration = 0
+		CalculatePotentials()
+		RaiseEvent Changed(Me, New WhereEventArgs(-1, -1))
+	End Sub
+
+	''' <summary>Устанавливает базисные значения в матрицу методом северо-западного
+	''' угла. Рассчитывает начальные потенциалы.</summary>
+	Public Sub NorthWestCorner()
+		Dim cloned_store_caps() As Rational, cloned_shop_caps() As Rational
+		Dim store As Integer = 0, shop As Integer = 0
+
+		m_base_done = False
+		ClearBase()
+		cloned_store_caps = CType(m_store_caps.Clone(), Rational())
+		cloned_shop_caps = CType(m_shop_caps.Clone(), Rational())
+
+		' From the top-left cell the walk goes down when the store closes and right when the shop
+		' closes, with MinimalElement's tie rule, and ends at the bottom-right cell.
+		For i As Integer = 0 To m_base.Length - 1
+			m_base(i) = New Coord(store, shop)
+			m_cells(store, shop).is_base = True
+			If cloned_store_caps(store) <= cloned_shop_caps(shop) _
+				AndAlso store < cloned_store_caps.Length - 1 Then
+				m_cells(store, shop).quantity = cloned_store_caps(store)
+				cloned_shop_caps(shop) -= cloned_store_caps(store)
+				store += 1
+			Else
+				m_cells(store, shop).quantity = cloned_shop_caps(shop)
+				cloned_store_caps(store) -= cloned_shop_caps(shop)
+				shop += 1
+			End If
+		Next
 		m_base_done = True
 		m_iteration = 0
 		CalculatePotentials()

@@ -67,6 +67,12 @@ Friend Class TPMatrixDisplay
         End Get
     End Property
 
+    Shared Sub New()
+        m_text_format = New StringFormat()
+        m_text_format.Alignment = StringAlignment.Center
+        m_text_format.LineAlignment = StringAlignment.Center
+    End Sub
+
     Public Sub New()
         InitializeComponent()
         ' With Opaque set, the background is never erased, so OnPaint has to fill every area
@@ -102,7 +108,7 @@ Friend Class TPMatrixDisplay
             For r% = 0 To m_tpm.StoresCount - 1
                 If e.ClipRectangle.IntersectsWith(master_r) Then
                     .DrawRectangle(ForegroundPen, master_r)
-                    .DrawString(m_tpm.Stores(r).ToString(), Font, ForegroundBrush, master_r, m_text_format)
+                    .DrawString(m_tpm.StoreCaps(r).ToString(), Font, ForegroundBrush, master_r, m_text_format)
                 End If
                 master_r.Offset(0, m_cell_size)
             Next
@@ -226,11 +232,33 @@ Friend Class TPMatrixDisplay
         ' less.
         Dim i% = e.Y \ m_cell_size - 1, j% = e.X \ m_cell_size - 1
         If m_tpm Is Nothing Then Exit Sub
-        If i < -1 OrElse i > m_tpm.StoresCount Then Exit Sub
-        If j < -1 OrElse j > m_tpm.ShopsCount Then Exit Sub
+        If i < -1 OrElse i >= m_tpm.StoresCount Then Exit Sub
+        If j < -1 OrElse j >= m_tpm.ShopsCount Then Exit Sub
         ' The top-left cell holds the total cost, not a store or shop, so it raises no event.
         If i = -1 AndAlso j = -1 Then Exit Sub
         RaiseEvent ClickEx(Me, New WhereEventArgs(i, j))
+    End Sub
+
+    ''' <summary>
+    ''' Selects a cell or a capacity header. A cell outside a finished basis also gets its proposed
+    ''' base change: the cycle, the leaving cell and the nearest basis cells in its row and column.
+    ''' </summary>
+    Public Sub SetSelection(row As Integer, column As Integer)
+        m_selection = New Coord(row, column)
+        If m_tpm.IsBaseDone AndAlso Not m_tpm.IsBase(row, column) Then
+            m_cycle = m_tpm.ProposeBaseChange(row, column, m_loser)
+            neighbor_up = Nothing : neighbor_down = Nothing : neighbor_left = Nothing : neighbor_right = Nothing
+            For r% = 0 To m_tpm.StoresCount - 1
+                If m_tpm.IsBase(r, column) AndAlso r < row Then neighbor_up = r
+                If m_tpm.IsBase(r, column) AndAlso r > row AndAlso Not neighbor_down.HasValue Then neighbor_down = r
+            Next
+            For c% = 0 To m_tpm.ShopsCount - 1
+                If m_tpm.IsBase(row, c) AndAlso c < column Then neighbor_left = c
+                If m_tpm.IsBase(row, c) AndAlso c > column AndAlso Not neighbor_right.HasValue Then neighbor_right = c
+            Next
+        End If
+        RaiseEvent SelectionChanged(Me, New WhereEventArgs(row, column))
+        Invalidate()
     End Sub
 
     Private Sub ResizeAppropriately()
