@@ -166,8 +166,9 @@ Structure Rational
 	Public Shared Operator <(ByVal r1 As Rational, ByVal r2 As Rational) _
 		   As Boolean
 
-		' The difference has a positive denominator, so the sign of its numerator decides.
-		Return ((r1 - r2).m_p < 0)
+		' Both denominators are positive, so cross products decide; Integer times UInt32 is a Long
+		' and does not overflow.
+		Return (r1.m_p * r2.m_q < r2.m_p * r1.m_q)
 	End Operator
 
 

@@ -136,9 +136,12 @@ Public Class JobTests
     <Fact>
     Public Sub MinimalElementBuildsTheBasisWithCost()
         OpenExample()
+        ClickCell(0, 0)
+        wnd.txtNewValue.Text = "3/4"
+        wnd.btnNewValue.PerformClick()
         wnd.btnMinElement.PerformClick()
-        Assert.Contains("(1,3) -> 20" & vbLf & "(2,1) -> 10" & vbLf & "(3,2) -> 40" & vbLf & "(2,3) -> 20" & vbLf & "(3,3) -> 10", wnd.TPMD.Matrix.Dump().Replace(vbCr, ""))
-        Assert.Equal("250", wnd.TPMD.Matrix.GetCost().ToString())
+        Assert.Contains("(1,1) -> 10" & vbLf & "(1,3) -> 10" & vbLf & "(3,2) -> 40" & vbLf & "(2,3) -> 30" & vbLf & "(3,3) -> 10", wnd.TPMD.Matrix.Dump().Replace(vbCr, ""))
+        Assert.Equal("515/2", wnd.TPMD.Matrix.GetCost().ToString())
     End Sub
 
     <Fact>
