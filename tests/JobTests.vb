@@ -136,6 +136,10 @@ Public Class JobTests
     <Fact>
     Public Sub MinimalElementBuildsTheBasisWithCost()
         OpenExample()
+        wnd.btnMinElement.PerformClick()
+        Assert.Contains("(1,3) -> 20" & vbLf & "(2,1) -> 10" & vbLf & "(3,2) -> 40" & vbLf & "(2,3) -> 20" & vbLf & "(3,3) -> 10", wnd.TPMD.Matrix.Dump().Replace(vbCr, ""))
+        Assert.Equal("250", wnd.TPMD.Matrix.GetCost().ToString())
+        wnd.btnResetBase.PerformClick()
         ClickCell(0, 0)
         wnd.txtNewValue.Text = "3/4"
         wnd.btnNewValue.PerformClick()
