@@ -86,6 +86,7 @@ Public Class RuleTests
         Assert.Equal("-3/4", Rational.Parse("-3/4").ToString())
         Assert.Equal("5/6", (Rational.Parse("1/2") + Rational.Parse("1/3")).ToString())
         Assert.Equal("3/2", (Rational.Parse("3/4") / Rational.Parse("1/2")).ToString())
+        Assert.Equal("-3/2", (Rational.Parse("1/2") / Rational.Parse("-1/3")).ToString())
         Assert.True(Rational.Parse("2/3") > Rational.Parse("3/5"))
         Assert.True(Rational.Parse("3/4") < Integer.MaxValue)
         Assert.True(Rational.Parse("2/4") = Rational.Parse("1/2"))
