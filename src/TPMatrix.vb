@@ -249,9 +249,9 @@ Class TPMatrix
 		Dim cloned_store_caps() As Rational, cloned_shop_caps() As Rational
 		Dim good_stores As BitArray, good_shops As BitArray
 		Dim i As Integer = 0
-		Dim min_shop, min_store As Integer
-		Dim minc As Coord
-		Dim minq As Rational
+		Dim shop, store As Integer
+		Dim min_cell As Coord
+		Dim min_price As Rational
 
 		m_base_done = False
 
@@ -268,37 +268,37 @@ Class TPMatrix
 		' and shop are both open; the strict < keeps the first such cell in row-major order on
 		' ties.
 		While i < cloned_store_caps.Length + cloned_shop_caps.Length - 1
-			minq = Integer.MaxValue
-			For min_store = 0 To cloned_store_caps.GetUpperBound(0)
-				If good_stores(min_store) Then
-					For min_shop = 0 To cloned_shop_caps.GetUpperBound(0)
-						If good_shops(min_shop) AndAlso _
-						   m_cells(min_store, min_shop).price < minq Then
-							minc = New Coord(min_store, min_shop)
-							minq = m_cells(min_store, min_shop).price
+			min_price = Integer.MaxValue
+			For store = 0 To cloned_store_caps.GetUpperBound(0)
+				If good_stores(store) Then
+					For shop = 0 To cloned_shop_caps.GetUpperBound(0)
+						If good_shops(shop) AndAlso _
+						   m_cells(store, shop).price < min_price Then
+							min_cell = New Coord(store, shop)
+							min_price = m_cells(store, shop).price
 						End If
-					Next min_shop
+					Next shop
 				End If
-			Next min_store
-			m_base(i) = minc
-			m_cells(minc.row, minc.column).is_base = True
+			Next store
+			m_base(i) = min_cell
+			m_cells(min_cell.row, min_cell.column).is_base = True
 			i += 1
 
 			' The cell takes the smaller of remaining supply and demand and closes that store or
 			' shop. On a tie only the store closes, so the shop stays open with 0 left and can
 			' still get zero-quantity basis cells. This keeps the count at stores+shops-1. The
 			' last open store is never closed, so its row stays available to the end.
-			If cloned_store_caps(minc.row) <= cloned_shop_caps(minc.column) _
+			If cloned_store_caps(min_cell.row) <= cloned_shop_caps(min_cell.column) _
 				AndAlso NumBitsSet(good_stores) > 1 Then
-				good_stores.Set(minc.row, False)
-				m_cells(minc.row, minc.column).quantity _
-				   = cloned_store_caps(minc.row)
-				cloned_shop_caps(minc.column) -= cloned_store_caps(minc.row)
+				good_stores.Set(min_cell.row, False)
+				m_cells(min_cell.row, min_cell.column).quantity _
+				   = cloned_store_caps(min_cell.row)
+				cloned_shop_caps(min_cell.column) -= cloned_store_caps(min_cell.row)
 			Else
-				good_shops.Set(minc.column, False)
-				m_cells(minc.row, minc.column).quantity = _
-				   cloned_shop_caps(minc.column)
-				cloned_store_caps(minc.row) -= cloned_shop_caps(minc.column)
+				good_shops.Set(min_cell.column, False)
+				m_cells(min_cell.row, min_cell.column).quantity = _
+				   cloned_shop_caps(min_cell.column)
+				cloned_store_caps(min_cell.row) -= cloned_shop_caps(min_cell.column)
 			End If
 		End While
 		m_base_done = True
@@ -478,27 +478,27 @@ Class TPMatrix
 	''' нужно вызвать ProposeBaseChange(). Также не работает в первой фазе базиса.
 	''' </exception>
 	Public Sub ChangeBase()
-		Dim c As Coord, bg As Boolean
-		Dim [rem] As Rational
+		Dim c As Coord, gains As Boolean
+		Dim moved As Rational
 		If Not m_base_done Then
 			Throw New InvalidOperationException()
 		End If
 
 		' The entering cell may hold a quantity from an earlier run, so it is zeroed before
-		' receiving rem.
+		' receiving moved.
 		m_cells(m_cycle(0).row, m_cycle(0).column).quantity = 0
 
-		[rem] = m_cells(m_loser.row, m_loser.column).quantity
-		bg = True
-		' Even positions gain rem and odd ones lose it, so row and column totals stay the same and
-		' the loser drops to 0. Quantities 0,7,3,4 with rem 4 become 4,3,7,0.
+		moved = m_cells(m_loser.row, m_loser.column).quantity
+		gains = True
+		' Even positions gain moved and odd ones lose it, so row and column totals stay the same and
+		' the loser drops to 0. Quantities 0,7,3,4 with moved = 4 become 4,3,7,0.
 		For Each c In m_cycle
-			If bg Then
-				m_cells(c.row, c.column).quantity += [rem]
+			If gains Then
+				m_cells(c.row, c.column).quantity += moved
 			Else
-				m_cells(c.row, c.column).quantity -= [rem]
+				m_cells(c.row, c.column).quantity -= moved
 			End If
-			bg = Not bg
+			gains = Not gains
 		Next
 		m_cells(m_cycle(0).row, m_cycle(0).column).is_base = True
 		m_cells(m_loser.row, m_loser.column).is_base = False
