@@ -166,14 +166,14 @@ Friend Class TPMatrixDisplay
 
             'GHOST CYCLE
             If m_tpm.IsBaseDone AndAlso Not m_tpm.IsBase(m_selection.row, m_selection.column) Then
-                Dim coneg_weight As Boolean = True
+                Dim plus_sign As Boolean = True
                 ' m_cycle must be set whenever this branch runs, because For Each over Nothing
                 ' throws. Signs alternate, and the first node gets "+".
                 For Each node As Coord In m_cycle
                     ' The sign goes in the bottom-left quarter, which is free of the price, the
                     ' potential sum and the quantity.
-                    .DrawString(IIf(coneg_weight, "+", "-").ToString(), Font, ForegroundBrush, New RectangleF(m_cell_size * (node.column + 1), m_cell_size * (node.row + 1) + m_cell_size \ 2, m_cell_size \ 2, m_cell_size \ 2), m_text_format)
-                    coneg_weight = Not coneg_weight
+                    .DrawString(IIf(plus_sign, "+", "-").ToString(), Font, ForegroundBrush, New RectangleF(m_cell_size * (node.column + 1), m_cell_size * (node.row + 1) + m_cell_size \ 2, m_cell_size \ 2, m_cell_size \ 2), m_text_format)
+                    plus_sign = Not plus_sign
                 Next
             End If
             'NETWORK
