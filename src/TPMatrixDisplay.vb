@@ -154,7 +154,7 @@ Friend Class TPMatrixDisplay
                             ' price_area is now the bottom-right quarter, so its top-left corner
                             ' is the cell centre. With size 50 this puts a 10-pixel dot on the
                             ' centre, where the base lines cross.
-                            .FillEllipse(ForegroundBrush, price_area.Left - m_cell_size \ 10, price_area.Top - m_cell_size \ 10, m_cell_size \ 5, m_cell_size \ 5)
+                            .FillEllipse(ForegroundBrush, price_area.Left - m_cell_size \ 10, price_area.Top - m_cell_size \ 10, m_cell_size \ m_circle_size_factor, m_cell_size \ m_circle_size_factor)
                             .DrawString(m_tpm.Quantity(r, c).ToString(), Font, ForegroundBrush, price_area, m_text_format)
                         End If
                     End If
@@ -213,7 +213,7 @@ Friend Class TPMatrixDisplay
             'GHOST LINES
             If m_tpm.IsBaseDone AndAlso Not m_tpm.IsBase(m_selection.row, m_selection.column) Then
                 Dim cell_center As Point = GetCellCenter(m_selection.row, m_selection.column)
-                .FillEllipse(GhostBrush, cell_center.X - m_cell_size \ 10, cell_center.Y - m_cell_size \ 10, m_cell_size \ 5, m_cell_size \ 5)
+                .FillEllipse(GhostBrush, cell_center.X - m_cell_size \ 10, cell_center.Y - m_cell_size \ 10, m_cell_size \ m_circle_size_factor, m_cell_size \ m_circle_size_factor)
                 ' Each neighbour that has a value gets a line from the selected cell's centre. A
                 ' neighbour of Nothing draws no line in that direction.
                 If neighbor_up.HasValue Then .DrawLine(GhostPen, cell_center, GetCellCenter(neighbor_up, m_selection.column))
