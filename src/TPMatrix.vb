@@ -672,15 +672,6 @@ Class TPMatrix
 			End If
 		Next
 
-		For i = column - 1 To 0 Step -1
-			If m_cells(row, i).is_base Then
-				If Not VisitHelper(row, i) Then
-					Exit For
-				End If
-				Return True
-			End If
-		Next
-
 		' Пробуем пойти направо
 		For i = column + 1 To m_shop_caps.Length - 1
 			If m_cells(row, i).is_base Then
