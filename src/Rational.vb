@@ -132,7 +132,7 @@ Structure Rational
 
 
 	''' <summary>Деление двух дробных чисел.</summary>
-	''' <exception cref="System.DivideByZeroException">Возникает, если r2 = 0
+	''' <exception cref="System.ArgumentException">Возникает, если r2 = 0
 	''' </exception>
 	Public Shared Operator /(ByVal r1 As Rational, ByVal r2 As Rational) _
 		   As Rational
