@@ -1,7 +1,7 @@
 <Assembly: CollectionBehavior(DisableTestParallelization:=True)>
 
 ''' <summary>
-''' One test a job of JOBS.md, on a shown MainWnd driven as a user drives it: buttons by
+''' One test for each thing a user does, on a shown MainWnd driven as a user drives it: buttons by
 ''' PerformClick and the matrix by mouse clicks. Dialogs and message boxes are not opened.
 ''' </summary>
 Public Class JobTests

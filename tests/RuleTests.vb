@@ -1,4 +1,4 @@
-''' <summary>The rules of TPMatrix, Rational and the matrix file that the jobs rest on.</summary>
+''' <summary>The rules of TPMatrix, Rational and the matrix file that the program rests on.</summary>
 Public Class RuleTests
 
     Private Shared Function Caps(m As TPMatrix) As String
