@@ -137,7 +137,8 @@ Structure Rational
 	Public Shared Operator /(ByVal r1 As Rational, ByVal r2 As Rational) _
 		   As Rational
 
-		' The sign of r2 moves to the numerator, so the denominator stays positive: 1/2 / -1/3 = -3/2.
+		' The sign of r2 moves to the numerator, so the denominator stays positive:
+		' 1/2 / -1/3 = -3/2.
 		Return New Rational(Math.Sign(r2.m_p) * r1.m_p * r2.m_q, r1.m_q * Math.Abs(r2.m_p))
 	End Operator
 

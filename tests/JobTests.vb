@@ -1,8 +1,9 @@
 <Assembly: CollectionBehavior(DisableTestParallelization:=True)>
 
 ''' <summary>
-''' One test for each thing a user does, on a shown MainWnd driven as a user drives it: buttons by
-''' PerformClick and the matrix by mouse clicks. Dialogs and message boxes are not opened.
+''' One test for each thing a user does, on a shown MainWnd driven as a user drives it:
+''' buttons by PerformClick and the matrix by mouse clicks. Dialogs and message boxes are not
+''' opened.
 ''' </summary>
 Public Class JobTests
     Implements IDisposable
